@@ -395,12 +395,12 @@ EndControllerLoop:
 
                         Try
                             ' Go to the directory of the file because if the file contains multiple dots it fills the system with whitespaces.
-                            My.Computer.FileSystem.CurrentDirectory = fromFile.Substring(0, fromFile.LastIndexOf("\"))
+                            My.Computer.FileSystem.CurrentDirectory = fromFile.Substring(0, fromFile.LastIndexOfAny("\/".ToCharArray))
 
                             ' A file counts as changed only if its last write time is strictly
                             ' later than the picker value. Example: picker at midnight today, so a
                             ' file saved at 09:00 today is copied and one saved yesterday is not.
-                            If My.Computer.FileSystem.GetFileInfo(fromFile.Substring(fromFile.LastIndexOf("\") + 1)).LastWriteTime > DateTimePickerChangedAfterDate.Value Then
+                            If My.Computer.FileSystem.GetFileInfo(fromFile.Substring(fromFile.LastIndexOfAny("\/".ToCharArray) + 1)).LastWriteTime > DateTimePickerChangedAfterDate.Value Then
                                 bCopyOk = True
 
                                 'Skip the file if the destination file exists and skipping is selected
@@ -479,12 +479,12 @@ EndControllerLoop:
                                 Dim bRetryCopy As Boolean = False
 
                                 ' Go to the directory of the file because if the file contains multiple dots it fills the system with whitespaces.
-                                My.Computer.FileSystem.CurrentDirectory = fromFile.Substring(0, fromFile.LastIndexOf("\"))
+                                My.Computer.FileSystem.CurrentDirectory = fromFile.Substring(0, fromFile.LastIndexOfAny("\/".ToCharArray))
                                 ' Create destination dir first to prevent filesystemobject from copying filesto root in destination 
-                                My.Computer.FileSystem.CreateDirectory(toFile.Substring(0, toFile.LastIndexOf("\")))
+                                My.Computer.FileSystem.CreateDirectory(toFile.Substring(0, toFile.LastIndexOfAny("\/".ToCharArray)))
                                 ' The working directory is changed for each file. oldDir, captured
                                 ' at the start, is restored after the run.
-                                My.Computer.FileSystem.CurrentDirectory = toFile.Substring(0, toFile.LastIndexOf("\"))
+                                My.Computer.FileSystem.CurrentDirectory = toFile.Substring(0, toFile.LastIndexOfAny("\/".ToCharArray))
 
                                 ' The \\?\ prefix lets the Unicode CopyFile accept paths longer
                                 ' than the usual path length limit. Passing False for
@@ -630,8 +630,8 @@ EndControllerLoop:
 
         Try
             Dim numericVal As Long = Long.Parse(TextBox_SkipIfFileIsLargerThan.Text, NumberStyles.Number)
-            My.Computer.FileSystem.CurrentDirectory = filePath.Substring(0, filePath.LastIndexOf("\"))
-            If My.Computer.FileSystem.GetFileInfo(filePath.Substring(filePath.LastIndexOf("\") + 1)).Length > numericVal Then Return True
+            My.Computer.FileSystem.CurrentDirectory = filePath.Substring(0, filePath.LastIndexOfAny("\/".ToCharArray))
+            If My.Computer.FileSystem.GetFileInfo(filePath.Substring(filePath.LastIndexOfAny("\/".ToCharArray) + 1)).Length > numericVal Then Return True
             Return False
         Catch ex As Exception
             Return False
@@ -650,7 +650,7 @@ EndControllerLoop:
         ' excludes "a.tmp.bak". Other regex characters pass through unchanged.
         If TextBoxExcludedFiles.Text.Trim = String.Empty Then Return False
 
-        Dim fileToCompare As String = FilePath.Substring(FilePath.LastIndexOf("\") + 1)
+        Dim fileToCompare As String = FilePath.Substring(FilePath.LastIndexOfAny("\/".ToCharArray) + 1)
         Dim strMatchString As String = TextBoxExcludedFiles.Text
         Dim filetypes() As String
         Dim i As Integer
@@ -701,7 +701,7 @@ EndControllerLoop:
         ' currentTargetdir\a\yyyy-MM-dd_b.txt. The folder tree is kept and only the file name
         ' carries the stamp.
         If RadioButton_AppendToFilename.Checked Then
-            strTargetFilename = FilePath.Substring(FilePath.LastIndexOf("\") + 1)
+            strTargetFilename = FilePath.Substring(FilePath.LastIndexOfAny("\/".ToCharArray) + 1)
             relativeTargetDir = FilePath.Substring(TextBoxFrom.Text.Length)
             ' If only filename is in dir dont write the last dir
             relativeTargetDir = relativeTargetDir.Substring(0, Len(relativeTargetDir) - Len(strTargetFilename))
@@ -711,7 +711,7 @@ EndControllerLoop:
         ' For a zip the result is only the folder inside the archive: "\a" for "\a\b.txt", and
         ' empty for a file in the source root. UpdateFile puts the file under that folder.
         If RadioButton_AppendToZIP.Checked Then
-            toTargetFolderAndFileName = relativePathFilename.Substring(0, relativePathFilename.LastIndexOf("\"))
+            toTargetFolderAndFileName = relativePathFilename.Substring(0, relativePathFilename.LastIndexOfAny("\/".ToCharArray))
         End If
 
         ' Joining parts can leave doubled backslashes. Two Replace passes shrink runs of up to
@@ -808,7 +808,7 @@ EndControllerLoop:
             ' "Docs.xml" gives "Docs.zip". With no profile the name is "Changes.zip".
             If dateTimeModifier = String.Empty Then
                 If OptionsXML.CurrentlyLoadedXMLFile <> String.Empty Then
-                    dateTimeModifier = OptionsXML.CurrentlyLoadedXMLFile.Substring(OptionsXML.CurrentlyLoadedXMLFile.LastIndexOf("\") + 1)
+                    dateTimeModifier = OptionsXML.CurrentlyLoadedXMLFile.Substring(OptionsXML.CurrentlyLoadedXMLFile.LastIndexOfAny("\/".ToCharArray) + 1)
                     dateTimeModifier = dateTimeModifier.Substring(0, dateTimeModifier.IndexOf("."))
                 Else
                     dateTimeModifier = "Changes"
@@ -912,6 +912,7 @@ EndControllerLoop:
             Dim cmdLineargs As String() = System.Environment.GetCommandLineArgs()
             ExeFilePath = Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().GetName().CodeBase)
             If ExeFilePath.Substring(0, 6) = "file:\" Then ExeFilePath = ExeFilePath.Substring(6, ExeFilePath.Length - 6)
+            If ExeFilePath.Substring(0, 6) = "file:/" Then ExeFilePath = ExeFilePath.Substring(5, ExeFilePath.Length - 5)
 
             ' The profile used last is remembered in the registry under HKEY_CURRENT_USER. A
             ' profile path given on the command line takes precedence.
@@ -931,7 +932,7 @@ EndControllerLoop:
 
             OptionsXML = New XMLSettingsFile(defaultXmlFile)
 
-            SetFormTitle("(File name: " & OptionsXML.CurrentlyLoadedXMLFile.Substring(OptionsXML.CurrentlyLoadedXMLFile.LastIndexOf("\") + 1) & ")")
+            SetFormTitle("(File name: " & OptionsXML.CurrentlyLoadedXMLFile.Substring(OptionsXML.CurrentlyLoadedXMLFile.LastIndexOfAny("\/".ToCharArray) + 1) & ")")
 
             If cmdLineargs.Length <= 1 Then doUpdateCheck()
 
@@ -1135,7 +1136,7 @@ EndControllerLoop:
         SaveFileDialog.Filter = "XML-Files (*.xml)|*.xml|All files (*.*)|*.*"
 
         If OptionsXML.CurrentlyLoadedXMLFile <> String.Empty Then
-            SaveFileDialog.InitialDirectory = OptionsXML.CurrentlyLoadedXMLFile.Substring(0, OptionsXML.CurrentlyLoadedXMLFile.LastIndexOf("\"))
+            SaveFileDialog.InitialDirectory = OptionsXML.CurrentlyLoadedXMLFile.Substring(0, OptionsXML.CurrentlyLoadedXMLFile.LastIndexOfAny("\/".ToCharArray))
         Else
             SaveFileDialog.InitialDirectory = ExeFilePath
         End If
@@ -1143,7 +1144,7 @@ EndControllerLoop:
         Dim retVal As DialogResult = SaveFileDialog.ShowDialog()
         If retVal = Windows.Forms.DialogResult.OK AndAlso SaveFileDialog.FileName <> String.Empty Then
             OptionsXML.SaveAs(SaveFileDialog.FileName)
-            SetFormTitle("(File name: " & OptionsXML.CurrentlyLoadedXMLFile.Substring(OptionsXML.CurrentlyLoadedXMLFile.LastIndexOf("\") + 1) & ")")
+            SetFormTitle("(File name: " & OptionsXML.CurrentlyLoadedXMLFile.Substring(OptionsXML.CurrentlyLoadedXMLFile.LastIndexOfAny("\/".ToCharArray) + 1) & ")")
         End If
 
     End Sub
@@ -1151,7 +1152,7 @@ EndControllerLoop:
     Private Sub ToolStripMenuItemFileOpen_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OpenToolStripMenuItem.Click
         OpenFileDialog.Filter = "XML-Files (*.xml)|*.xml|All files (*.*)|*.*"
         If OptionsXML.CurrentlyLoadedXMLFile <> String.Empty Then
-            OpenFileDialog.InitialDirectory = OptionsXML.CurrentlyLoadedXMLFile.Substring(0, OptionsXML.CurrentlyLoadedXMLFile.LastIndexOf("\"))
+            OpenFileDialog.InitialDirectory = OptionsXML.CurrentlyLoadedXMLFile.Substring(0, OptionsXML.CurrentlyLoadedXMLFile.LastIndexOfAny("\/".ToCharArray))
         Else
             OpenFileDialog.InitialDirectory = ExeFilePath
         End If
@@ -1164,7 +1165,7 @@ EndControllerLoop:
             ' updates until all fields are filled.
             OptionsXML.ReadOnly = True
             ShowDataSet()
-            SetFormTitle("(File name: " & OptionsXML.CurrentlyLoadedXMLFile.Substring(OptionsXML.CurrentlyLoadedXMLFile.LastIndexOf("\") + 1) & ")")
+            SetFormTitle("(File name: " & OptionsXML.CurrentlyLoadedXMLFile.Substring(OptionsXML.CurrentlyLoadedXMLFile.LastIndexOfAny("\/".ToCharArray) + 1) & ")")
             If Not OptionsXML.ReadOnly Then CallScan()
         End If
 
@@ -1330,7 +1331,7 @@ EndControllerLoop:
 
         OptionsXML = New XMLSettingsFile()
 
-        SetFormTitle("(File name: " & OptionsXML.CurrentlyLoadedXMLFile.Substring(OptionsXML.CurrentlyLoadedXMLFile.LastIndexOf("\") + 1) & ")")
+        SetFormTitle("(File name: " & OptionsXML.CurrentlyLoadedXMLFile.Substring(OptionsXML.CurrentlyLoadedXMLFile.LastIndexOfAny("\/".ToCharArray) + 1) & ")")
         SetAutoSaveImage()
         OptionsXML.ReadOnly = False
         CallScan()
