@@ -1446,7 +1446,7 @@ EndControllerLoop:
     Private Sub OpenDestinationFolder_Button_Click(ByVal sender As Object, ByVal e As EventArgs) Handles OpenDestinationFolder_Button.Click
         'Checks if the example target is an existing dir then opens it.
         If My.Computer.FileSystem.DirectoryExists(LabelToDirExample.Text) Then
-            System.Diagnostics.Process.Start("explorer.exe", ControlChars.Quote & LabelToDirExample.Text & ControlChars.Quote)
+            System.Diagnostics.Process.Start("explorer.exe", ControlChars.Quote & LabelToDirExample.Text.TrimEnd("\"c) & ControlChars.Quote)
             Exit Sub
         End If
 
