@@ -1,0 +1,154 @@
+Imports System.IO
+Imports Xunit
+
+''' <summary>
+''' Runs the built program unattended, as "CopyChangedFiles.exe PROFILE.xml", one run at a time.
+''' </summary>
+Public Class CopyJobTests
+
+    Private ReadOnly folder As String = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())).FullName
+    Private ReadOnly source As String = Path.Combine(folder, "src")
+    Private ReadOnly destination As String = Directory.CreateDirectory(Path.Combine(folder, "dst")).FullName
+    Private ReadOnly today As String = Date.Now.ToString("yyyy-MM-dd")
+
+    Private Function MakeFile(ByVal relativePath As String, ByVal content As String) As String
+        Dim filePath As String = Path.Combine(source, relativePath)
+        Directory.CreateDirectory(Path.GetDirectoryName(filePath))
+        File.WriteAllText(filePath, content)
+        Return filePath
+    End Function
+
+    Private Sub MakeTree()
+        MakeFile("a.txt", "a")
+        MakeFile(Path.Combine("sub", "b.txt"), "b")
+        File.SetLastWriteTime(MakeFile("old.txt", "old"), New Date(2020, 1, 1))
+    End Sub
+
+    ''' <summary>
+    ''' Writes a profile from key/value pairs and runs the program with it until it closes.
+    ''' </summary>
+    Private Function RunProfile(ByVal name As String, ByVal ParamArray settings As String()) As String
+        Dim profile As String = Path.Combine(folder, name & ".xml")
+        Dim xml As New Text.StringBuilder("<Settings>")
+        xml.AppendFormat("<TextBoxFrom>{0}</TextBoxFrom><TextBoxTo>{1}</TextBoxTo>", source, destination)
+        For i As Integer = 0 To settings.Length - 1 Step 2
+            xml.AppendFormat("<{0}>{1}</{0}>", settings(i), settings(i + 1))
+        Next
+        File.WriteAllText(profile, xml.Append("</Settings>").ToString)
+
+        Dim root As String = AppDomain.CurrentDomain.BaseDirectory
+        Dim program As String = Path.Combine(root, "CopyChangedFiles.exe")
+        While Not Directory.Exists(Path.Combine(root, "stubs"))
+            root = Path.GetDirectoryName(root)
+        End While
+        Dim start As New ProcessStartInfo("mono", """" & program & """ """ & profile & """")
+        start.UseShellExecute = False
+        start.EnvironmentVariables("MONO_IOMAP") = "all"
+        start.EnvironmentVariables("LD_PRELOAD") = Path.Combine(root, "stubs", "kernel32.so")
+        Using run As Process = Process.Start(start)
+            If Not run.WaitForExit(60000) Then
+                run.Kill()
+                Assert.True(False, "The program did not close after its run.")
+            End If
+        End Using
+        Return profile
+    End Function
+
+    Private Function CopiedFiles() As String()
+        Return Directory.GetFiles(destination, "*", SearchOption.AllDirectories).Select(Function(f) f.Substring(destination.Length + 1)).OrderBy(Function(f) f, StringComparer.Ordinal).ToArray()
+    End Function
+
+    <Fact>
+    Public Sub DateModeCopiesTheChangedFilesIntoAStampedFolder()
+        MakeTree()
+
+        RunProfile("Docs", "CheckBoxAppendDate", "True", "RadioButton_AppendToDir", "True")
+
+        Assert.Equal({Path.Combine(today, "a.txt"), Path.Combine(today, "sub", "b.txt")}, CopiedFiles())
+        Assert.Equal("b", File.ReadAllText(Path.Combine(destination, today, "sub", "b.txt")))
+    End Sub
+
+    <Fact>
+    Public Sub TheStampGoesOnTheFileNames()
+        MakeTree()
+
+        RunProfile("Docs", "CheckBoxAppendDate", "True", "RadioButton_AppendToFilename", "True")
+
+        Assert.Equal({today & "_a.txt", Path.Combine("sub", today & "_b.txt")}, CopiedFiles())
+    End Sub
+
+    <Fact>
+    Public Sub AZipNamedAfterTheProfileHoldsTheChangedFilesUnderTheirFolders()
+        MakeTree()
+
+        RunProfile("Docs", "RadioButton_AppendToZIP", "True")
+
+        Assert.Equal({"Docs.zip"}, CopiedFiles())
+        Using zip As Ionic.Zip.ZipFile = Ionic.Zip.ZipFile.Read(Path.Combine(destination, "Docs.zip"))
+            Assert.Equal({"a.txt", "sub/b.txt"}, zip.Entries.Select(Function(e) e.FileName).OrderBy(Function(f) f, StringComparer.Ordinal).ToArray())
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ChecksumModeCopiesOnlyFilesWhoseContentChanged()
+        MakeTree()
+        RunProfile("Docs", "RadioButton_CompareBinary", "True")
+        Assert.Equal({"a.txt", "old.txt", Path.Combine("sub", "b.txt")}, CopiedFiles())
+
+        Directory.Delete(destination, True)
+        Directory.CreateDirectory(destination)
+        MakeFile(Path.Combine("sub", "b.txt"), "b changed")
+        RunProfile("Docs", "RadioButton_CompareBinary", "True")
+
+        Assert.Equal({Path.Combine("sub", "b.txt")}, CopiedFiles())
+    End Sub
+
+    <Fact>
+    Public Sub FileTypesExclusionsAndTheSizeLimitKeepFilesOut()
+        MakeFile("a.txt", "a")
+        MakeFile("c.doc", "c")
+        MakeFile("d.log", "d")
+        MakeFile("skip-me.txt", "s")
+        MakeFile("big.txt", New String("x"c, 200))
+
+        RunProfile("Docs", "TextBoxFileTypes", "*.txt;*.doc", "TextBoxExcludedFiles", "skip*", "TextBox_SkipIfFileIsLargerThan", "100")
+
+        Assert.Equal({"a.txt", "c.doc"}, CopiedFiles())
+    End Sub
+
+    <Fact>
+    Public Sub AnExistingDestinationFileGetsANumberOrIsSkipped()
+        MakeFile("b.txt", "new")
+        File.WriteAllText(Path.Combine(destination, "b.txt"), "old")
+
+        RunProfile("Docs", "RadioButtonAppendNumberToDestination", "True")
+        Assert.Equal({"b-2.txt", "b.txt"}, CopiedFiles())
+        Assert.Equal("new", File.ReadAllText(Path.Combine(destination, "b-2.txt")))
+
+        RunProfile("Docs", "RadioButton_SkipFile", "True")
+        Assert.Equal({"b-2.txt", "b.txt"}, CopiedFiles())
+        Assert.Equal("old", File.ReadAllText(Path.Combine(destination, "b.txt")))
+    End Sub
+
+    <Fact>
+    Public Sub ATestRunWritesNothing()
+        MakeTree()
+
+        RunProfile("Docs", "CheckBoxAppendDate", "True", "CheckBox_TestRun", "True")
+
+        Assert.Empty(CopiedFiles())
+        Assert.Empty(Directory.GetDirectories(destination))
+    End Sub
+
+    <Fact>
+    Public Sub SetToNowAfterEachRunStoresTheNewDateInTheProfile()
+        MakeTree()
+        Dim started As Date = Date.Now.AddSeconds(-1)
+
+        Dim profile As String = RunProfile("Docs", "CheckBox_UpdateAfterRun", "True", "CheckBox_SaveTime", "True", "DateTimePickerChangedAfterDate", "2019-01-01 00:00:00", "AutoSave", "True")
+
+        Assert.Equal(3, CopiedFiles().Length)
+        Assert.True(Convert.ToDateTime(New XMLSettingsFile(profile).getValueSTRING("DateTimePickerChangedAfterDate")) >= started)
+    End Sub
+
+End Class
