@@ -45,6 +45,8 @@ Public Class CopyJobTests
         start.UseShellExecute = False
         start.EnvironmentVariables("MONO_IOMAP") = "all"
         start.EnvironmentVariables("LD_PRELOAD") = Path.Combine(root, "stubs", "kernel32.so")
+        ' The registry, where the program remembers the profile used last, lives under HOME.
+        start.EnvironmentVariables("HOME") = folder
         Using run As Process = Process.Start(start)
             If Not run.WaitForExit(60000) Then
                 run.Kill()
