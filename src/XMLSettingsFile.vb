@@ -38,7 +38,6 @@ Public Class XMLSettingsFile
         Set(ByVal value As String)
             loadedXMLFile = value
             settingsDocument = New XmlDocument
-            settingsDocument.XmlResolver = Nothing
             Try
                 settingsDocument.Load(value)
             Catch ex As Exception
