@@ -24,8 +24,9 @@ Public Class XMLSettingsFile
     End Sub
 
     ''' <summary>
-    ''' Loads the file. A missing or unreadable file gives an empty profile that keeps the path, so
-    ''' Save writes there later.
+    ''' Loads the file. A missing file gives an empty profile that keeps the path, so Save writes
+    ''' there later; a file that is there but can't be loaded gives one with no path, so Save leaves
+    ''' it alone.
     ''' </summary>
     Public Sub New(ByVal xmlFile As String)
         CurrentlyLoadedXMLFile = xmlFile
@@ -42,6 +43,7 @@ Public Class XMLSettingsFile
                 settingsDocument.Load(value)
             Catch ex As Exception
                 settingsDocument = newSettingsDocument()
+                If IO.File.Exists(value) Then loadedXMLFile = String.Empty
             End Try
             Dirty = False
         End Set

@@ -69,7 +69,7 @@ Public Class XMLSettingsFileTests
     End Sub
 
     <Fact>
-    Public Sub AMissingFileGivesAnEmptyProfileThatSaveCreates()
+    Public Sub AMissingFileGivesAnEmptyProfileThatSaveCreatesAndAFileThatIsNoProfileIsLeftAlone()
         Dim profile As String = Path.Combine(folder, "missing.xml")
         Dim settings As New XMLSettingsFile(profile)
 
@@ -80,6 +80,15 @@ Public Class XMLSettingsFileTests
         settings.Save()
 
         Assert.Equal("True", New XMLSettingsFile(profile).getValueSTRING("UpdateCheckOnAppStart"))
+
+        Dim notes As String = Path.Combine(folder, "notes.txt")
+        File.WriteAllText(notes, "plain text")
+        Dim notAProfile As New XMLSettingsFile(notes)
+
+        Assert.Equal(String.Empty, notAProfile.CurrentlyLoadedXMLFile)
+        Assert.Equal(String.Empty, notAProfile.getValueSTRING("TextBoxFrom"))
+        notAProfile.Save()
+        Assert.Equal("plain text", File.ReadAllText(notes))
     End Sub
 
 End Class
