@@ -1509,7 +1509,7 @@ EndControllerLoop:
     End Sub
 
     Private Function IsApplicationRunning() As Boolean
-        For Each aProcess As Process In System.Diagnostics.Process.GetProcesses()
+        For Each aProcess As Process In System.Diagnostics.Process.GetProcessesByName(System.Diagnostics.Process.GetCurrentProcess.ProcessName)
             If System.Diagnostics.Process.GetCurrentProcess.ProcessName = aProcess.ProcessName And Not (System.Diagnostics.Process.GetCurrentProcess.Id = aProcess.Id) Then
                 Return True
             End If
