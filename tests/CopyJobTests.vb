@@ -2,7 +2,8 @@ Imports System.IO
 Imports Xunit
 
 ''' <summary>
-''' Runs the built program unattended, as "CopyChangedFiles.exe PROFILE.xml", one run at a time.
+''' Runs the built program, one run at a time: unattended as "CopyChangedFiles.exe PROFILE.xml",
+''' or as a second copy beside one that is open.
 ''' </summary>
 Public Class CopyJobTests
 
@@ -28,6 +29,17 @@ Public Class CopyJobTests
     ''' Writes a profile from key/value pairs and runs the program with it until it closes.
     ''' </summary>
     Private Function RunProfile(ByVal name As String, ByVal ParamArray settings As String()) As String
+        Dim profile As String = WriteProfile(name, settings)
+        Using run As Process = StartProgram(profile)
+            If Not run.WaitForExit(60000) Then
+                run.Kill()
+                Assert.True(False, "The program did not close after its run.")
+            End If
+        End Using
+        Return profile
+    End Function
+
+    Private Function WriteProfile(ByVal name As String, ByVal settings As String()) As String
         Dim profile As String = Path.Combine(folder, name & ".xml")
         Dim xml As New Text.StringBuilder("<Settings>")
         xml.AppendFormat("<TextBoxFrom>{0}</TextBoxFrom><TextBoxTo>{1}</TextBoxTo>", source, destination)
@@ -35,25 +47,26 @@ Public Class CopyJobTests
             xml.AppendFormat("<{0}>{1}</{0}>", settings(i), settings(i + 1))
         Next
         File.WriteAllText(profile, xml.Append("</Settings>").ToString)
+        Return profile
+    End Function
 
+    ''' <summary>
+    ''' Starts the built program as the README does: through stubs/CopyChangedFiles, the copy of
+    ''' the Mono binary under which every copy of the program has its own process name.
+    ''' </summary>
+    Private Function StartProgram(ByVal ParamArray arguments As String()) As Process
         Dim root As String = AppDomain.CurrentDomain.BaseDirectory
         Dim program As String = Path.Combine(root, "CopyChangedFiles.exe")
         While Not Directory.Exists(Path.Combine(root, "stubs"))
             root = Path.GetDirectoryName(root)
         End While
-        Dim start As New ProcessStartInfo("mono", """" & program & """ """ & profile & """")
+        Dim start As New ProcessStartInfo(Path.Combine(root, "stubs", "CopyChangedFiles"), String.Join(" ", arguments.Prepend(program).Select(Function(a) """" & a & """")))
         start.UseShellExecute = False
         start.EnvironmentVariables("MONO_IOMAP") = "all"
         start.EnvironmentVariables("LD_PRELOAD") = Path.Combine(root, "stubs", "kernel32.so")
         ' The registry, where the program remembers the profile used last, lives under HOME.
         start.EnvironmentVariables("HOME") = folder
-        Using run As Process = Process.Start(start)
-            If Not run.WaitForExit(60000) Then
-                run.Kill()
-                Assert.True(False, "The program did not close after its run.")
-            End If
-        End Using
-        Return profile
+        Return Process.Start(start)
     End Function
 
     Private Function CopiedFiles() As String()
@@ -151,6 +164,22 @@ Public Class CopyJobTests
 
         Assert.Equal(3, CopiedFiles().Length)
         Assert.True(Convert.ToDateTime(New XMLSettingsFile(profile).getValueSTRING("DateTimePickerChangedAfterDate")) >= started)
+    End Sub
+
+    <Fact>
+    Public Sub ASecondCopyCopiesNothingAndWaitsAtItsAlreadyOpenedBox()
+        MakeTree()
+
+        Using first As Process = StartProgram(), second As Process = StartProgram(WriteProfile("Docs", {}))
+            Dim closedByItself As Boolean = second.WaitForExit(5000)
+            first.Kill()
+            If Not closedByItself Then second.Kill()
+            first.WaitForExit()
+            second.WaitForExit()
+
+            Assert.False(closedByItself, "The second copy closed by itself.")
+            Assert.Empty(CopiedFiles())
+        End Using
     End Sub
 
 End Class
