@@ -29,12 +29,21 @@ Public Class CopyJobTests
     ''' Writes a profile from key/value pairs and runs the program with it until it closes.
     ''' </summary>
     Private Function RunProfile(ByVal name As String, ByVal ParamArray settings As String()) As String
-        Dim profile As String = WriteProfile(name, settings)
-        Using run As Process = StartProgram(profile)
-            If Not run.WaitForExit(60000) Then
-                run.Kill()
-                Assert.True(False, "The program did not close after its run.")
-            End If
+        Return Run(WriteProfile(name, settings))
+    End Function
+
+    ''' <summary>
+    ''' Runs the program with a profile until it closes, answering its "Error during copy" box with
+    ''' Enter when one is expected, as a user clicks OK.
+    ''' </summary>
+    Private Function Run(ByVal profile As String, Optional ByVal answerErrorBox As Boolean = False) As String
+        Using program As Process = StartProgram(profile)
+            For second As Integer = 1 To 60
+                If program.WaitForExit(1000) Then Return profile
+                If answerErrorBox Then Process.Start(New ProcessStartInfo("xdotool", "search --name ""^Error during copy$"" key --window %1 Return") With {.UseShellExecute = False}).WaitForExit()
+            Next
+            program.Kill()
+            Assert.True(False, "The program did not close after its run.")
         End Using
         Return profile
     End Function
