@@ -391,6 +391,7 @@ EndControllerLoop:
 
                     ''''''''''' Only copy on condition above comparing file date changed file date, lastcopieddate and file exists.
                     Dim bCopyOk As Boolean = False
+                    Dim pathSumXmlTag As String = String.Empty
                     If RadioButton_CompareDateTimeSize.Checked Then
 
                         Try
@@ -411,18 +412,31 @@ EndControllerLoop:
                             Log(Date.Now.ToShortDateString & " " & fromFile)
                             Log(Date.Now.ToShortDateString & " Doing a copy overrite")
                             Log(ex.Message)
+                            bCopyOk = True
                         End Try
                     End If
 
                     If RadioButton_CompareBinary.Checked Then '''''''''''''''''''''''''''''''''''''''''''''''''''''
-                        Dim stream As FileStream = File.OpenRead(fromFile)
+                        Dim stream As FileStream = Nothing
                         Dim mySha256 As New SHA256Managed
                         Dim hashValue() As Byte
-                        hashValue = mySha256.ComputeHash(stream)
+                        ' A file that can't be read, such as one locked by another process, is
+                        ' logged as an error and left out of this run, with nothing recorded.
+                        Try
+                            stream = File.OpenRead(fromFile)
+                            hashValue = mySha256.ComputeHash(stream)
+                        Catch ex As Exception
+                            Log(Date.Now.ToShortDateString & " Could not read file to check if its changed: " & fromFile)
+                            Log(Date.Now.ToShortDateString & " Error Message: " & ex.Message)
+                            bError = True
+                            bShowLogTab = True
+                            Continue For
+                        Finally
+                            If Not stream Is Nothing Then stream.Close()
+                        End Try
                         Dim checkSumString As String = BitConverter.ToString(hashValue).Replace("-", String.Empty)
                         Dim pathEncoding As New UnicodeEncoding
                         Dim hash2Value() As Byte = pathEncoding.GetBytes(fromFile)
-                        Dim pathSumXmlTag As String = String.Empty
                         hashValue = mySha256.ComputeHash(hash2Value)
                         ' The element name is "ID" plus the SHA-256 of the path's UTF-16 bytes in
                         ' hex. A raw path cannot be an XML element name, and the prefix keeps the
@@ -445,6 +459,9 @@ EndControllerLoop:
                         ' next time.
                         If oldCheckSumString <> checkSumString Then
                             bCopyOk = True
+
+                            'Skip the file if the destination file exists and skipping is selected
+                            If RadioButton_SkipFile.Checked AndAlso My.Computer.FileSystem.FileExists(getToFile(fromFile)) Then bCopyOk = False
                             If Not CheckBox_TestRun.Checked Then
                                 If oldCheckSumString = String.Empty Then
                                     Dim xmlSumElement As XmlNode = XMLChecksumDocument.CreateElement(pathSumXmlTag)
@@ -545,6 +562,10 @@ EndControllerLoop:
                         Catch ex As Exception
                             Log(Date.Now.ToShortDateString & " Copy failed. FomFile: " & fromPathForCopy & " ToFile: " & toPathForCopy)
                             Log(Date.Now.ToShortDateString & " Error Message: " & ex.Message)
+
+                            ' The checksum recorded for this file above is dropped, so the next run
+                            ' sees the file as changed and copies it again.
+                            If pathSumXmlTag <> String.Empty AndAlso Not XMLChecksumRoot.Item(pathSumXmlTag) Is Nothing Then XMLChecksumRoot.RemoveChild(XMLChecksumRoot.Item(pathSumXmlTag))
 
                             bError = True
                             bShowLogTab = True

@@ -128,6 +128,23 @@ Public Class CopyJobTests
     End Sub
 
     <Fact>
+    Public Sub ChecksumModeCopiesAFailedFileAgainAndGoesOnPastAFileItCannotRead()
+        MakeFile("a.txt", "a")
+        MakeFile(Path.Combine("sub", "b.txt"), "b")
+        Process.Start("ln", "-s nothing " & Path.Combine(source, "gone.txt")).WaitForExit()
+        Directory.CreateDirectory(Path.Combine(destination, "a.txt"))
+
+        Run(WriteProfile("Docs", {"RadioButton_CompareBinary", "True"}), True)
+        Assert.Equal({Path.Combine("sub", "b.txt")}, CopiedFiles())
+
+        Directory.Delete(Path.Combine(destination, "a.txt"))
+        File.Delete(Path.Combine(source, "gone.txt"))
+        RunProfile("Docs", "RadioButton_CompareBinary", "True")
+
+        Assert.Equal({"a.txt", Path.Combine("sub", "b.txt")}, CopiedFiles())
+    End Sub
+
+    <Fact>
     Public Sub FileTypesExclusionsAndTheSizeLimitKeepFilesOut()
         MakeFile("a.txt", "a")
         MakeFile("c.doc", "c")
