@@ -596,6 +596,7 @@ EndControllerLoop:
                         bError = True
                     End Try
                 End If
+                myZip.Dispose()
             End If
         Else
             bCopyRunning = False
@@ -616,8 +617,10 @@ EndControllerLoop:
         My.Computer.FileSystem.CurrentDirectory = oldDir
 
         ' Moving the picker to now makes the next run copy only later changes. With
-        ' CheckBox_SaveTime checked, the ValueChanged handler also stores it in the profile.
-        If CheckBox_UpdateAfterRun.Checked Then DateTimePickerChangedAfterDate.Value = Now
+        ' CheckBox_SaveTime checked, the ValueChanged handler also stores it in the profile. A run
+        ' that was stopped (bCopyRunning is cleared by the stop click), had errors or was a test
+        ' run leaves the picker, so the next run picks up the files that were not copied.
+        If CheckBox_UpdateAfterRun.Checked AndAlso bCopyRunning AndAlso Not bError AndAlso Not CheckBox_TestRun.Checked Then DateTimePickerChangedAfterDate.Value = Now
 
         LabelStatus.Text = "Finished: " & dailyCopyCounter & " files"
 
@@ -732,7 +735,7 @@ EndControllerLoop:
         ' For a zip the result is only the folder inside the archive: "\a" for "\a\b.txt", and
         ' empty for a file in the source root. UpdateFile puts the file under that folder.
         If RadioButton_AppendToZIP.Checked Then
-            toTargetFolderAndFileName = relativePathFilename.Substring(0, relativePathFilename.LastIndexOfAny("\/".ToCharArray))
+            toTargetFolderAndFileName = relativePathFilename.Substring(0, Math.Max(0, relativePathFilename.LastIndexOfAny("\/".ToCharArray)))
         End If
 
         ' Joining parts can leave doubled backslashes. Two Replace passes shrink runs of up to
@@ -745,13 +748,16 @@ EndControllerLoop:
         If startsWithSlash Then toTargetFolderAndFileName = "\" & toTargetFolderAndFileName
 
         ' With numbering chosen, an existing "b.txt" leads to the first free name among "b-2.txt",
-        ' "b-3.txt" and so on. The split is at the last dot of the whole path.
+        ' "b-3.txt" and so on. The split is at the last dot of the file name; a name without one,
+        ' such as "README", gets "README-2".
         If RadioButtonAppendNumberToDestination.Checked AndAlso My.Computer.FileSystem.FileExists(toTargetFolderAndFileName) Then
             bIsFileNameFree = False
             counter = 1
+            Dim extensionStart As Integer = toTargetFolderAndFileName.LastIndexOf(".")
+            If extensionStart < toTargetFolderAndFileName.LastIndexOfAny("\/".ToCharArray) Then extensionStart = toTargetFolderAndFileName.Length
             While Not bIsFileNameFree
-                fileName = toTargetFolderAndFileName.Substring(0, toTargetFolderAndFileName.LastIndexOf("."))
-                extension = toTargetFolderAndFileName.Substring(toTargetFolderAndFileName.LastIndexOf("."))
+                fileName = toTargetFolderAndFileName.Substring(0, extensionStart)
+                extension = toTargetFolderAndFileName.Substring(extensionStart)
                 counter = counter + 1
                 bIsFileNameFree = Not My.Computer.FileSystem.FileExists(fileName & "-" & counter & extension)
                 If bIsFileNameFree Then toTargetFolderAndFileName = fileName & "-" & counter & extension
@@ -830,7 +836,7 @@ EndControllerLoop:
             If dateTimeModifier = String.Empty Then
                 If OptionsXML.CurrentlyLoadedXMLFile <> String.Empty Then
                     dateTimeModifier = OptionsXML.CurrentlyLoadedXMLFile.Substring(OptionsXML.CurrentlyLoadedXMLFile.LastIndexOfAny("\/".ToCharArray) + 1)
-                    dateTimeModifier = dateTimeModifier.Substring(0, dateTimeModifier.IndexOf("."))
+                    If dateTimeModifier.Contains(".") Then dateTimeModifier = dateTimeModifier.Substring(0, dateTimeModifier.IndexOf("."))
                 Else
                     dateTimeModifier = "Changes"
                 End If
@@ -1260,6 +1266,9 @@ EndControllerLoop:
         CheckBoxOverWriteDestination.Enabled = False
         ButtonLoateTo.Enabled = False
         ButtonLocateFrom.Enabled = False
+        ' New and Open rescan the source and change the settings, which the running loop reads.
+        NewToolStripMenuItem.Enabled = False
+        OpenToolStripMenuItem.Enabled = False
         TextBoxExcludedFiles.Enabled = False
         CheckBoxScanBeforeCopy.Enabled = False
         dailyCopyCounter = 0
@@ -1294,6 +1303,8 @@ EndControllerLoop:
         CheckBoxOverWriteDestination.Enabled = True
         ButtonLoateTo.Enabled = True
         ButtonLocateFrom.Enabled = True
+        NewToolStripMenuItem.Enabled = True
+        OpenToolStripMenuItem.Enabled = True
         TextBoxExcludedFiles.Enabled = True
         CheckBoxScanBeforeCopy.Enabled = True
         ProgressBarCopyProgress.Value = 0
@@ -1494,8 +1505,8 @@ EndControllerLoop:
 
     Private Sub TextBox_SkipIfFileIsLargerThan_TextChanged(ByVal sender As Object, ByVal e As EventArgs) Handles TextBox_SkipIfFileIsLargerThan.TextChanged
         ' Reformats the entry with group separators and moves the caret to the end. Text that
-        ' cannot be parsed becomes 0, which skipfileIfLargerThanCriteriaApply treats as "skip
-        ' anything larger than 0 bytes"; an empty box disables the limit.
+        ' cannot be parsed, or an emptied box, becomes 0. FormatNumber without a leading digit
+        ' writes 0 as an empty text, so the box shows empty, and an empty box disables the limit.
         Dim numericVal As Long = 0
         Try
             numericVal = Long.Parse(TextBox_SkipIfFileIsLargerThan.Text, NumberStyles.Number)

@@ -111,6 +111,15 @@ Public Class CopyJobTests
         Using zip As Ionic.Zip.ZipFile = Ionic.Zip.ZipFile.Read(Path.Combine(destination, "Docs.zip"))
             Assert.Equal({"a.txt", "sub/b.txt"}, zip.Entries.Select(Function(e) e.FileName).OrderBy(Function(f) f, StringComparer.Ordinal).ToArray())
         End Using
+
+        ' A profile file without an extension, and a source folder ending in a separator.
+        Dim archiveProfile As String = Path.Combine(folder, "Archive")
+        File.WriteAllText(archiveProfile, String.Format("<Settings><TextBoxFrom>{0}/</TextBoxFrom><TextBoxTo>{1}</TextBoxTo><RadioButton_AppendToZIP>True</RadioButton_AppendToZIP></Settings>", source, destination))
+        Run(archiveProfile)
+        Assert.Equal({"Archive.zip", "Docs.zip"}, CopiedFiles())
+        Using zip As Ionic.Zip.ZipFile = Ionic.Zip.ZipFile.Read(Path.Combine(destination, "Archive.zip"))
+            Assert.Equal({"a.txt", "sub/b.txt"}, zip.Entries.Select(Function(e) e.FileName).OrderBy(Function(f) f, StringComparer.Ordinal).ToArray())
+        End Using
     End Sub
 
     <Fact>
@@ -160,33 +169,43 @@ Public Class CopyJobTests
     <Fact>
     Public Sub AnExistingDestinationFileGetsANumberOrIsSkipped()
         MakeFile("b.txt", "new")
+        MakeFile("README", "new")
         File.WriteAllText(Path.Combine(destination, "b.txt"), "old")
+        File.WriteAllText(Path.Combine(destination, "README"), "old")
 
         RunProfile("Docs", "RadioButtonAppendNumberToDestination", "True")
-        Assert.Equal({"b-2.txt", "b.txt"}, CopiedFiles())
+        Assert.Equal({"README", "README-2", "b-2.txt", "b.txt"}, CopiedFiles())
         Assert.Equal("new", File.ReadAllText(Path.Combine(destination, "b-2.txt")))
 
         RunProfile("Docs", "RadioButton_SkipFile", "True")
-        Assert.Equal({"b-2.txt", "b.txt"}, CopiedFiles())
+        RunProfile("Docs", "RadioButton_SkipFile", "True", "RadioButton_CompareBinary", "True")
+        Assert.Equal({"README", "README-2", "b-2.txt", "b.txt"}, CopiedFiles())
         Assert.Equal("old", File.ReadAllText(Path.Combine(destination, "b.txt")))
     End Sub
 
     <Fact>
-    Public Sub ATestRunWritesNothing()
+    Public Sub ATestRunWritesNothingAndLeavesTheDate()
         MakeTree()
 
-        RunProfile("Docs", "CheckBoxAppendDate", "True", "CheckBox_TestRun", "True")
+        Dim profile As String = RunProfile("Docs", "CheckBoxAppendDate", "True", "CheckBox_TestRun", "True", "CheckBox_UpdateAfterRun", "True", "CheckBox_SaveTime", "True", "DateTimePickerChangedAfterDate", "2019-01-01 00:00:00", "AutoSave", "True")
 
         Assert.Empty(CopiedFiles())
         Assert.Empty(Directory.GetDirectories(destination))
+        Assert.Equal(New Date(2019, 1, 1), Convert.ToDateTime(New XMLSettingsFile(profile).getValueSTRING("DateTimePickerChangedAfterDate")))
     End Sub
 
     <Fact>
-    Public Sub SetToNowAfterEachRunStoresTheNewDateInTheProfile()
+    Public Sub SetToNowAfterEachRunStoresTheNewDateInTheProfileOnceNoCopyFailed()
         MakeTree()
-        Dim started As Date = Date.Now.AddSeconds(-1)
+        Dim settings As String() = {"CheckBox_UpdateAfterRun", "True", "CheckBox_SaveTime", "True", "DateTimePickerChangedAfterDate", "2019-01-01 00:00:00", "AutoSave", "True"}
+        Directory.CreateDirectory(Path.Combine(destination, "a.txt"))
 
-        Dim profile As String = RunProfile("Docs", "CheckBox_UpdateAfterRun", "True", "CheckBox_SaveTime", "True", "DateTimePickerChangedAfterDate", "2019-01-01 00:00:00", "AutoSave", "True")
+        Dim profile As String = Run(WriteProfile("Docs", settings), True)
+        Assert.Equal(New Date(2019, 1, 1), Convert.ToDateTime(New XMLSettingsFile(profile).getValueSTRING("DateTimePickerChangedAfterDate")))
+
+        Directory.Delete(Path.Combine(destination, "a.txt"))
+        Dim started As Date = Date.Now.AddSeconds(-1)
+        RunProfile("Docs", settings)
 
         Assert.Equal(3, CopiedFiles().Length)
         Assert.True(Convert.ToDateTime(New XMLSettingsFile(profile).getValueSTRING("DateTimePickerChangedAfterDate")) >= started)
