@@ -426,13 +426,12 @@ EndControllerLoop:
                             stream = File.OpenRead(fromFile)
                             hashValue = mySha256.ComputeHash(stream)
                         Catch ex As Exception
+                            If Not stream Is Nothing Then stream.Close()
                             Log(Date.Now.ToShortDateString & " Could not read file to check if its changed: " & fromFile)
                             Log(Date.Now.ToShortDateString & " Error Message: " & ex.Message)
                             bError = True
                             bShowLogTab = True
                             Continue For
-                        Finally
-                            If Not stream Is Nothing Then stream.Close()
                         End Try
                         Dim checkSumString As String = BitConverter.ToString(hashValue).Replace("-", String.Empty)
                         Dim pathEncoding As New UnicodeEncoding
