@@ -149,10 +149,10 @@ Partial Public Class CopyChangedFilesMainForm
 
                             '------------Check files in subdirs
                             Try
-                                Dim globalSubDirectories1 As ReadOnlyCollection(Of String) = My.Computer.FileSystem.GetDirectories(dirsToScan(0))
+                                Dim subDirectories As ReadOnlyCollection(Of String) = My.Computer.FileSystem.GetDirectories(dirsToScan(0))
 
                                 Dim subDirectory As String
-                                For Each subDirectory In globalSubDirectories1
+                                For Each subDirectory In subDirectories
                                     dirsToScan.Add(subDirectory)
                                 Next
                             Catch ex As Exception
@@ -162,13 +162,13 @@ Partial Public Class CopyChangedFilesMainForm
                             Try
                                 ' The filter text is split on ";", so "*.txt;*.doc" searches both
                                 ' patterns in each folder.
-                                Dim globalMyFiles1 As ReadOnlyCollection(Of String) = My.Computer.FileSystem.GetFiles(dirsToScan(0), Microsoft.VisualBasic.FileIO.SearchOption.SearchTopLevelOnly, strWildcards.Split(";"c))
+                                Dim filesInDirectory As ReadOnlyCollection(Of String) = My.Computer.FileSystem.GetFiles(dirsToScan(0), Microsoft.VisualBasic.FileIO.SearchOption.SearchTopLevelOnly, strWildcards.Split(";"c))
 
-                                Dim strFile8 As String
-                                For Each strFile8 In globalMyFiles1
+                                Dim foundFile As String
+                                For Each foundFile In filesInDirectory
                                     If filesToScan Is Nothing Then filesToScan = New System.Collections.ObjectModel.Collection(Of String)
 
-                                    filesToScan.Add(strFile8)
+                                    filesToScan.Add(foundFile)
                                 Next
                             Catch ex As Exception
                             End Try
@@ -310,10 +310,10 @@ EndControllerLoop:
 
                             '------------Check files in subdirs
                             Try
-                                Dim globalSubDirectories As ReadOnlyCollection(Of String) = My.Computer.FileSystem.GetDirectories(dirsToScan(0))
+                                Dim subDirectories As ReadOnlyCollection(Of String) = My.Computer.FileSystem.GetDirectories(dirsToScan(0))
 
                                 Dim subDirectory As String
-                                For Each subDirectory In globalSubDirectories
+                                For Each subDirectory In subDirectories
                                     dirsToScan.Add(subDirectory)
                                 Next
                             Catch ex As Exception
@@ -321,11 +321,11 @@ EndControllerLoop:
 
                             '------------Check fileextensions at this level
                             Try
-                                Dim globalMyFiles2 As ReadOnlyCollection(Of String) = My.Computer.FileSystem.GetFiles(dirsToScan(0), Microsoft.VisualBasic.FileIO.SearchOption.SearchTopLevelOnly, strWildcards.Split(";"c))
+                                Dim filesInDirectory As ReadOnlyCollection(Of String) = My.Computer.FileSystem.GetFiles(dirsToScan(0), Microsoft.VisualBasic.FileIO.SearchOption.SearchTopLevelOnly, strWildcards.Split(";"c))
 
-                                Dim strFile2 As String
-                                For Each strFile2 In globalMyFiles2
-                                    filesToScan.Add(strFile2)
+                                Dim foundFile As String
+                                For Each foundFile In filesInDirectory
+                                    filesToScan.Add(foundFile)
                                 Next
                             Catch ex As Exception
                             End Try
@@ -368,7 +368,7 @@ EndControllerLoop:
 
             ProgressBarCopyProgress.Maximum = filesToScan.Count
             Dim currFileCount As Integer = 0
-            Dim previousMilliSecondCount As DateTime = Now
+            Dim previousProgressUpdate As DateTime = Now
             Dim fromFile As String
             For Each fromFile In filesToScan
                 currFileCount = currFileCount + 1
@@ -377,8 +377,8 @@ EndControllerLoop:
                 ' The label, message pump and checksum save run at most once every 0.35 seconds so
                 ' large lists are not slowed by UI work. Saving here keeps recorded checksums if a
                 ' run is stopped or fails partway.
-                If previousMilliSecondCount.AddSeconds(0.35) < Now Then
-                    previousMilliSecondCount = Now
+                If previousProgressUpdate.AddSeconds(0.35) < Now Then
+                    previousProgressUpdate = Now
                     LabelStatus.Text = "Progress: " & currFileCount & "/" & filesToScan.Count
                     Application.DoEvents()
 
@@ -435,8 +435,8 @@ EndControllerLoop:
                         End Try
                         Dim checkSumString As String = BitConverter.ToString(hashValue).Replace("-", String.Empty)
                         Dim pathEncoding As New UnicodeEncoding
-                        Dim hash2Value() As Byte = pathEncoding.GetBytes(fromFile)
-                        hashValue = mySha256.ComputeHash(hash2Value)
+                        Dim pathBytes() As Byte = pathEncoding.GetBytes(fromFile)
+                        hashValue = mySha256.ComputeHash(pathBytes)
                         ' The element name is "ID" plus the SHA-256 of the path's UTF-16 bytes in
                         ' hex. A raw path cannot be an XML element name, and the prefix keeps the
                         ' name from starting with a digit. Each source path therefore maps to
@@ -909,12 +909,12 @@ EndControllerLoop:
         ' as it normally would.
         Dim resourceName As String = "CopyChangedFiles." & New System.Reflection.AssemblyName(args.Name).Name & ".dll"
 
-        Using all As System.IO.Stream = System.Reflection.Assembly.GetExecutingAssembly().GetManifestResourceStream(resourceName)
-            If all Is Nothing Then Return Nothing
+        Using resourceStream As System.IO.Stream = System.Reflection.Assembly.GetExecutingAssembly().GetManifestResourceStream(resourceName)
+            If resourceStream Is Nothing Then Return Nothing
 
             ' Get byte[] from the file
-            Dim buffer(CInt(all.Length - 1)) As Byte
-            all.Read(buffer, 0, buffer.Length)
+            Dim buffer(CInt(resourceStream.Length - 1)) As Byte
+            resourceStream.Read(buffer, 0, buffer.Length)
 
             Return System.Reflection.Assembly.Load(buffer)
         End Using
