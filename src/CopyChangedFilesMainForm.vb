@@ -7,7 +7,6 @@ Imports System.Xml
 Imports System.Globalization
 Imports System.Collections.ObjectModel
 Imports System.Reflection
-Imports System.Runtime.CompilerServices
 Imports Ionic.Zip
 
 Partial Public Class CopyChangedFilesMainForm
@@ -1377,7 +1376,6 @@ EndControllerLoop:
         End If
     End Sub
 
-    <MethodImpl(MethodImplOptions.NoInlining)>
     Public Sub doUpdateCheckThreaded()
 
         Dim myWeb As New Net.WebClient
@@ -1386,7 +1384,7 @@ EndControllerLoop:
             Dim remoteVersionNumber As String = My.Computer.FileSystem.ReadAllText(ExeFilePath & "\VersionCheck.txt")
             ' Any difference between the downloaded text and the assembly version string counts as
             ' a new version. Download or read failures are ignored.
-            If remoteVersionNumber <> String.Format("{0}", My.Application.Info.Version.ToString) Then
+            If remoteVersionNumber <> My.Application.Info.Version.ToString Then
 
                 If Me.InvokeRequired Then
                     Dim d As New UpdateUIDelegate(AddressOf UpdateNeededReady)
@@ -1534,9 +1532,8 @@ EndControllerLoop:
         My.Computer.Registry.SetValue("HKEY_CURRENT_USER\Software\CopyChangedFiles", stringKey, stringValue, Microsoft.Win32.RegistryValueKind.String)
     End Sub
 
-    <MethodImpl(MethodImplOptions.NoInlining)>
     Private Sub SetFormTitle(ByVal CustomText As String)
-        Me.Text = "Files to copy (v. " & String.Format("{0}", My.Application.Info.Version.ToString) & ")  " & CustomText
+        Me.Text = "Files to copy (v. " & My.Application.Info.Version.ToString & ")  " & CustomText
     End Sub
 
     Private Function IsApplicationRunning() As Boolean
@@ -1589,7 +1586,7 @@ EndControllerLoop:
         If OptionsXML.getValueSTRING("AutoSave") <> "True" Then
             AutoSaveToolStripMenuItem.Image = Nothing
         Else
-            AutoSaveToolStripMenuItem.Image = CType(My.Resources.Check_Mark_16, System.Drawing.Image)
+            AutoSaveToolStripMenuItem.Image = My.Resources.Check_Mark_16
         End If
     End Sub
 
