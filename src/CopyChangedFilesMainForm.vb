@@ -635,17 +635,17 @@ EndControllerLoop:
     ''' Every line goes to a text file in the temp folder as well as the list. That file is deleted
     ''' at each application start, so it only covers the current session.
     ''' </summary>
-    Private Function Log(ByVal ObjectLogText As String) As Object
-        My.Computer.FileSystem.WriteAllText(Path.GetTempPath & "CopyChangedFilesLog.txt", Date.Now & " " & ObjectLogText & vbCrLf, True)
-        ListBoxLog.Items.Add(ObjectLogText)
-    End Function
+    Private Sub Log(ByVal logText As String)
+        My.Computer.FileSystem.WriteAllText(Path.GetTempPath & "CopyChangedFilesLog.txt", Date.Now & " " & logText & vbCrLf, True)
+        ListBoxLog.Items.Add(logText)
+    End Sub
 
     ''' <summary>
     ''' The limit is in bytes, compared with FileInfo.Length. A file exactly at the limit is still
     ''' copied. Text with group separators, such as "1,048,576", parses under NumberStyles.Number.
     ''' Any failure means the file is not skipped.
     ''' </summary>
-    Private Function skipFileIfLargerThanCriteriaApply(ByVal filePath As String) As Object
+    Private Function skipFileIfLargerThanCriteriaApply(ByVal filePath As String) As Boolean
 
         If TextBox_SkipIfFileIsLargerThan.Text = String.Empty Then Return False
         If Not IsNumeric(TextBox_SkipIfFileIsLargerThan.Text) Then Return False
