@@ -15,7 +15,7 @@ Partial Public Class CopyChangedFilesMainForm
 
     Dim bCopyRunning As Boolean = False
     Dim currentTargetdir As String = String.Empty
-    Dim dailyCopyCounter As Integer = 0
+    Dim copiedFileCount As Integer = 0
     Dim dateTimeModifier As String = String.Empty
     Dim bError As Boolean = False
     Dim bSilentMode As Boolean = False
@@ -85,10 +85,10 @@ Partial Public Class CopyChangedFilesMainForm
     Public Sub UpdateFilesCount()
         If Not filesToScan Is Nothing Then
             LabelFilesCount.Text = "Files found: " & filesToScan.Count
-            LabelFilesCountEnable()
+            EnableCopyButtons()
         Else
             LabelFilesCount.Text = "Files found: 0"
-            LabelFilesCountDisable()
+            DisableCopyButtons()
         End If
     End Sub
 
@@ -546,9 +546,9 @@ EndControllerLoop:
                             '-------------------End Copy Command----------------------
 
                             ' Increment the copy counter when file has been copied
-                            dailyCopyCounter = dailyCopyCounter + 1
+                            copiedFileCount = copiedFileCount + 1
 
-                            Label_FilesCopied.Text = dailyCopyCounter & " files"
+                            Label_FilesCopied.Text = copiedFileCount & " files"
                             If RadioButton_AppendToZIP.Checked Then
                                 Log(Date.Now.ToShortDateString & " Zipped file " & fromFile)
                             Else
@@ -604,7 +604,7 @@ EndControllerLoop:
             XMLChecksumDocument.Save(ExeFilePath & "\CopyChangedFilesCheckSum.xml")
         End If
 
-        Log(Date.Now.ToShortDateString & " Copied " & dailyCopyCounter & " files")
+        Log(Date.Now.ToShortDateString & " Copied " & copiedFileCount & " files")
 
         ListBoxLog.SelectedIndex = ListBoxLog.Items.Count - 1
 
@@ -620,7 +620,7 @@ EndControllerLoop:
         ' run leaves the picker, so the next run picks up the files that were not copied.
         If CheckBox_UpdateAfterRun.Checked AndAlso bCopyRunning AndAlso Not bError AndAlso Not CheckBox_TestRun.Checked Then DateTimePickerChangedAfterDate.Value = Now
 
-        LabelStatus.Text = "Finished: " & dailyCopyCounter & " files"
+        LabelStatus.Text = "Finished: " & copiedFileCount & " files"
 
         ' Error occured during copy setting the log page as the selected tab page
         If bShowLogTab Then MainTabControl.SelectedTab = Log_TabPage
@@ -1229,14 +1229,14 @@ EndControllerLoop:
         If Not filesToScan Is Nothing Then LabelFilesCount.Text = "Parse of " & filesToScan.Count & " files"
     End Sub
 
-    Private Sub LabelFilesCountEnable()
+    Private Sub EnableCopyButtons()
         ButtonCopyChanges.Enabled = True
         ButtonCopyChanges.Text = "Copy changed files"
         ButtonCopyChanges_Logpage.Enabled = True
         ButtonCopyChanges_Logpage.Text = "Copy changed files"
     End Sub
 
-    Private Sub LabelFilesCountDisable()
+    Private Sub DisableCopyButtons()
         ButtonCopyChanges.Enabled = False
         ButtonCopyChanges.Text = "Copy changed files"
         ButtonCopyChanges_Logpage.Enabled = False
@@ -1269,7 +1269,7 @@ EndControllerLoop:
         OpenToolStripMenuItem.Enabled = False
         TextBoxExcludedFiles.Enabled = False
         CheckBoxScanBeforeCopy.Enabled = False
-        dailyCopyCounter = 0
+        copiedFileCount = 0
 
         DateTimePickerChangedAfterDate.Enabled = False
         CheckBox_SaveTime.Enabled = False
